@@ -113,7 +113,7 @@ Public Class Form1
             If open.FileName.Substring(open.FileName.Length - 3, 3) = "log" Or open.FileName.Substring(open.FileName.Length - 3, 3) = "LOG" Or open.FileName.Substring(open.FileName.Length - 3, 3) = "Log" Then
                 carica_dati(open.FileName)
                 ' strPath becomes the file's folder, where MakePDF creates its Report subfolder.
-                strPath = open.FileName.Remove(open.FileName.LastIndexOf("\"))
+                strPath = open.FileName.Remove(open.FileName.LastIndexOfAny({"\"c, "/"c}))
                 InitList()
                 BuildList()
 
@@ -752,8 +752,8 @@ Public Class Form1
         P_prev = -0.86
 
         'Eliminazione dell'estensione e dei campi di directory dal nome
-        pos = strFilename.LastIndexOf("\") + 1
-        ' pos is the first character after the last backslash, and index_max drops a 4-character
+        pos = strFilename.LastIndexOfAny({"\"c, "/"c}) + 1
+        ' pos is the first character after the last "\" or "/", and index_max drops a 4-character
         ' extension. "C:\logs\cycle12.log" gives pos 8 and index_max 7, so the report is
         ' cycle12.htm in the program folder.
         index_max = strFilename.Length - pos - 4 ' l'ultimo -4 è per l'eliminazione dell'estensione .log
@@ -1184,7 +1184,7 @@ Public Class Form1
             ' 1 is Element.ALIGN_CENTER.
             TabellaPdf.DefaultCell.HorizontalAlignment = 1
 
-            font = New iTextSharp.text.Font(iTextSharp.text.Font.FontFamily.HELVETICA, 15)
+            font = New iTextSharp.text.Font(iTextSharp.text.Font.HELVETICA, 15)
 
 
             TabellaPdf.AddCell(New Phrase(strOra, font))
@@ -1363,8 +1363,8 @@ Public Class Form1
             ' the same serial and cycle count.
             OutputFile = strPath & "\Report\" & HL.Items(0).AC_SerialNumber.ToString & "-" & HL.Items(0).AC_TotCicli.ToString & ".pdf"
 
-            myFont = New iTextSharp.text.Font(iTextSharp.text.Font.FontFamily.HELVETICA, 12)
-            myBoldFont = New iTextSharp.text.Font(iTextSharp.text.Font.FontFamily.TIMES_ROMAN, 20)
+            myFont = New iTextSharp.text.Font(iTextSharp.text.Font.HELVETICA, 12)
+            myBoldFont = New iTextSharp.text.Font(iTextSharp.text.Font.TIMES_ROMAN, 20)
             Try
 
                 ' Create a new file for output.

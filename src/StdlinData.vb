@@ -185,7 +185,7 @@ Public Class StdlinData
     ''' <summary>
     ''' Builds one character per byte using ConvertToChar.
     ''' </summary>
-    Private Function SBytesToStr(ByRef d As Byte(), start As Integer, len As Integer) As String
+    Friend Shared Function SBytesToStr(ByRef d As Byte(), start As Integer, len As Integer) As String
         Dim i As Integer
         Dim res As String = ""
         Dim c As Byte
@@ -200,7 +200,7 @@ Public Class StdlinData
     ''' Maps 0 to 9 onto "0" to "9" and 10 upward onto "A" and beyond, so 10 gives "A" and 15 gives
     ''' "F".
     ''' </summary>
-    Private Function ConvertToChar(v As Byte) As Char
+    Private Shared Function ConvertToChar(v As Byte) As Char
         If (v < 10) Then
             Return Chr(v + 48)
         End If
@@ -211,7 +211,7 @@ Public Class StdlinData
     ''' Reads len bytes as an unsigned little-endian number: bytes 34 12 give 0x1234 = 4660. Four
     ''' bytes reach at most 4294967295, which still fits in a Long.
     ''' </summary>
-    Private Function BytesToNum(ByRef d As Byte(), start As Integer, len As Integer) As Long
+    Friend Shared Function BytesToNum(ByRef d As Byte(), start As Integer, len As Integer) As Long
         Dim i As Integer
         Dim res As Long = 0
         Dim mult As Long

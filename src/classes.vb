@@ -333,3 +333,61 @@ Public Class HeaderDataList
 
 
 End Class
+
+Public Class SignedDataList
+
+    Public Items(0) As SignedData
+    Private num As Integer
+
+    Sub New()
+        num = 0
+    End Sub
+
+    Public Sub Add(ByRef d As SignedData)
+        ReDim Preserve Items(num)
+        Items(num) = New SignedData
+        d.CloneTo(Items(num))
+        num += 1
+    End Sub
+    Public Sub Clear()
+        num = 0
+        ReDim Items(num)
+    End Sub
+
+    Public Function Count() As Integer
+        Return num
+    End Function
+
+End Class
+
+''' <summary>
+''' One row of the folder list: a log's file name and the outcome of its cycle.
+''' </summary>
+Public Class LOG_Element
+    Public LogName As String = ""
+    Public Outcome As String = ""
+End Class
+
+Public Class Log_List
+
+    Public Items(0) As LOG_Element
+    Private num As Integer = 0
+
+    ''' <summary>
+    ''' Stores a copy, so the caller may fill and add the same element again.
+    ''' </summary>
+    Public Sub Add(ByRef d As LOG_Element)
+        ReDim Preserve Items(num)
+        Items(num) = New LOG_Element With {.LogName = d.LogName, .Outcome = d.Outcome}
+        num += 1
+    End Sub
+    Public Sub Clear()
+        num = 0
+        ReDim Items(num)
+    End Sub
+
+    Public Function NItems() As Integer
+        Return num
+    End Function
+
+End Class
