@@ -1433,8 +1433,9 @@ Public Class Form1
         Next
 
         Form2.Close()
-        ' Opens the Report folder in Explorer once all files are done.
-        System.Diagnostics.Process.Start("explorer.exe", OutputFolder)
+        ' Opens the Report folder in Explorer once all files are done. The folder is quoted and
+        ' has no closing "\", which Mono's command-line parser would take as an escape.
+        System.Diagnostics.Process.Start("explorer.exe", """" & OutputFolder.TrimEnd("\"c) & """")
 
     End Sub
 
