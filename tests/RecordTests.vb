@@ -42,6 +42,7 @@ Public Class RecordTests
         d(29) = 1
         Put(d, 30, 1012, 2)
         d(36) = &HC0
+        d(39) = &H40
         d(40) = &H1
 
         Dim st As New StdlinData
@@ -54,6 +55,8 @@ Public Class RecordTests
         Assert.Equal("VACUUM 1", New FaseCiclo().GetNome(st.UB_CycleStep, st.UB_CycleSubStep))
         Assert.Equal(1012, st.Allarme)
         Assert.Equal({1, 1, 0, 1, 0}, {st.Status_Switch_Magnet, st.Status_Switch_Door, st.Status_Switch_Lockin, st.Out_OUT24_EV1, st.Out_OUT24_EV2})
+        ' Byte 39 holds outputs F to A from bit 7 down.
+        Assert.Equal({0, 1, 0}, {st.Out_OUT230_F, st.Out_OUT230_E, st.Out_OUT230_D})
     End Sub
 
     <Fact>
