@@ -32,10 +32,10 @@ Public Class StdlinDataList
     Public Function GetPressureValue2() As StdlinDataAnalogLimit
 
         Dim limits As New StdlinDataAnalogLimit
-        Dim ns1(9) As Integer
-        Dim ns2(9) As Integer
-        Dim np1(9) As Integer
-        Dim np2(9) As Integer
+        Dim ns1(Math.Max(9, num)) As Integer
+        Dim ns2(Math.Max(9, num)) As Integer
+        Dim np1(Math.Max(9, num)) As Integer
+        Dim np2(Math.Max(9, num)) As Integer
         Dim j As Integer
         Dim preStato As Integer
         Dim prePress As Integer
@@ -51,8 +51,8 @@ Public Class StdlinDataList
         For j = 0 To num - 1
             ' A phase is identified by the sum UB_CycleStep + UB_CycleSubStep. When it changes,
             ' the phase just left is stored from the previous sample: its last pressure, its key
-            ' and its running min and max. The running min and max are then reset. Only ten slots
-            ' exist, so an eleventh phase change raises IndexOutOfRangeException.
+            ' and its running min and max. The running min and max are then reset. There is a slot
+            ' for every sample, and at least ten.
             If j <> 0 And (Items(j).UB_CycleStep + Items(j).UB_CycleSubStep <> preStato) Then
                 ns1(s1) = prePress
                 ns2(s1) = preStato
@@ -95,10 +95,10 @@ Public Class StdlinDataList
     End Function
     Public Sub GetPressureValue()
         Dim limits As New StdlinDataAnalogLimit
-        Dim np1(9) As Integer
-        Dim np2(9) As Integer
-        Dim np3(9) As Integer
-        Dim np4(9) As Integer
+        Dim np1(Math.Max(9, num)) As Integer
+        Dim np2(Math.Max(9, num)) As Integer
+        Dim np3(Math.Max(9, num)) As Integer
+        Dim np4(Math.Max(9, num)) As Integer
         Dim j As Integer
         Dim preStato As Integer
         Dim prePress As Integer
