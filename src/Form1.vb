@@ -187,7 +187,7 @@ Public Class Form1
 
                 While fi.MoveNext
                     file = fi.Current
-                    fs = New FileStream(file, FileMode.Open)
+                    fs = New FileStream(file, FileMode.Open, FileAccess.Read)
                     fs.Position = 0
                     lettore = New BinaryReader(fs)
 
@@ -217,12 +217,12 @@ Public Class Form1
                             If SL.Items(SL.Count - 1).Allarme = 0 Then
                                 SL.Items(SL.Count - 1).Allarme = -1
                             End If
+                            My_Element.Outcome = myFaseCiclo.GetAllarme(SL.Items(SL.Count - 1).Allarme)
+                            ' Removes the folder and one separator, leaving the bare file name.
+                            ' ListView1_Click and MakePDF join that name back onto strPath.
+                            My_Element.LogName = file.Remove(0, Path.Length + 1)
+                            LOG_Summary.Add(My_Element)
                         End If
-                        My_Element.Outcome = myFaseCiclo.GetAllarme(SL.Items(SL.Count - 1).Allarme)
-                        ' Removes the folder and one separator, leaving the bare file name.
-                        ' ListView1_Click and MakePDF join that name back onto strPath.
-                        My_Element.LogName = file.Remove(0, Path.Length + 1)
-                        LOG_Summary.Add(My_Element)
 
                     End If
                     lettore.Close()
@@ -285,13 +285,14 @@ Public Class Form1
         Dim BadData As Boolean
         Dim myerror As Boolean
 
+        ' legge un file dall'hard disk
+        fs = New FileStream(Path, FileMode.Open, FileAccess.Read)
+
         ' svuota tutti i vettori
         HL.Clear()
         SL.Clear()
         SIGND.Clear()
 
-        ' legge un file dall'hard disk
-        fs = New FileStream(Path, FileMode.Open)
         fs.Position = 0
         lettore = New BinaryReader(fs)
         BadData = False
@@ -340,6 +341,8 @@ Public Class Form1
 
 
         Loop
+        lettore.Close()
+        fs.Close()
 
         ' Needs at least one header. The first letter of its FW_SERIES picks the heading on the
         ' HTML and PDF reports; any other letter gives "LOG-Viewer".
@@ -357,9 +360,6 @@ Public Class Form1
             Case Else
                 strCompany = "LOG-Viewer"
         End Select
-
-        lettore.Close()
-        fs.Close()
 
         ' Records read before the failure stay in the lists and are still shown.
         If myerror Then
@@ -691,8 +691,8 @@ Public Class Form1
     End Function
 
     ''' <summary>
-    ''' Writes the HTML report to the Path set by elaboraDati, overwriting any earlier one. Errors
-    ''' while writing are swallowed, and fr_browser is shown either way.
+    ''' Writes the HTML report, in iso-8859-1, to the Path set by elaboraDati, overwriting any
+    ''' earlier one. Errors while writing are swallowed, and fr_browser is shown either way.
     ''' </summary>
     Private Sub MenuOpzioni_Modo_Utente_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuOpzioni_Modo_Utente.Click
         Dim index As Integer = 0
@@ -703,7 +703,7 @@ Public Class Form1
 
 
             ' Create a file to write to.
-            Using sw As StreamWriter = File.CreateText(Path)
+            Using sw As New StreamWriter(Path, False, System.Text.Encoding.GetEncoding("iso-8859-1"))
 
                 For index = 0 To strHtml.Count - 1
                     sw.WriteLine(strHtml.Item(index).ToString)
@@ -793,8 +793,8 @@ Public Class Form1
         ' Substring(0, 10) keeps the "dd/MM/yyyy" part of the first record's timestamp.
         int_pdf.Add(strTotCicli & HL.Items(0).AC_TotCicli.ToString & "    " & strTipoCiclo & myFaseCiclo.NomeCiclo(HL, 0) & "    " & strData & ":" & ConvertBinaryDataToString(SL.Items(0).Data).Substring(0, 10) & Environment.NewLine)
 
-        ' Index 3 is French. File.CreateText writes UTF-8 while the page declares iso-8859-1, so
-        ' the French labels with accented letters are swapped for their entity forms.
+        ' Index 3 is French, whose heading labels are swapped for their entity forms. The file
+        ' itself is written in iso-8859-1, the charset the page declares.
         If Not cmbLingua.SelectedIndex = 3 Then
 
             strHtml.Add("<br>")
@@ -1251,14 +1251,12 @@ Public Class Form1
         Try
             ' Column 1 holds the file name only in the folder view. In the single-file view it
             ' holds a date or the signature text, so opening that path fails and the catch shows
-            ' strMessage instead.
+            ' strMessage instead, before strFilename or the lists change.
             strNomeFileSel = ListView1.SelectedItems(0).SubItems(1).Text
             elemento = ListView1.SelectedItems(0).Index
 
+            carica_dati(strPath & "\" & strNomeFileSel)
             strFilename = strPath & "\" & strNomeFileSel
-
-
-            carica_dati(strFilename)
             InitList()
             BuildList()
 
@@ -1655,7 +1653,7 @@ Public Class Form1
 
                     ' The last row is the signature row that sign_report adds when SIGND is not
                     ' empty.
-                    ListView1.Items(ListView1.Items.Count - 1).SubItems.Item(1).Text = ValidationToPrint
+                    If SIGND.Count <> 0 Then ListView1.Items(ListView1.Items.Count - 1).SubItems.Item(1).Text = ValidationToPrint
 
                     If HL.Count > 0 Then
                         lblCiclo.Text = myFaseCiclo.NomeCiclo(HL, 0)

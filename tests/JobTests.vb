@@ -69,7 +69,11 @@ Public Class JobTests
 
     <Fact>
     Public Sub OpenLogReadsEveryRecord()
-        f.carica_dati(IO.Path.Combine(folder, "cycle_134_ok.log"))
+        Dim log As String = IO.Path.Combine(folder, "cycle_134_ok.log")
+        ' Another program may hold the log open for reading, as it would a read-only file.
+        Using held As New IO.FileStream(log, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
+            f.carica_dati(log)
+        End Using
 
         Assert.Equal({1, 98, 1}, {HL.Count, SL.Count, SIGND.Count})
         ' The header left Data at 0, so it takes the first sample's.
@@ -81,6 +85,8 @@ Public Class JobTests
 
     <Fact>
     Public Sub SelectFolderListsEachLog()
+        ' A log cut short inside its header is left out.
+        IO.File.WriteAllBytes(IO.Path.Combine(folder, "broken.log"), Text.Encoding.ASCII.GetBytes("HEADER0123456789"))
         SelectFolder()
 
         Assert.Equal(3, f.ListView1.Items.Count)
@@ -103,6 +109,9 @@ Public Class JobTests
         Assert.Equal({" ", "Evaluated by:", "", "", "", "", "", "M.ROSSI"}, cells(rows(98)))
         Assert.Equal("CYCLE 134°C", f.lblCiclo.Text)
         Assert.True(f.Btn_Indietro.Visible)
+        ' A click on a sample row reads its date as a file name: that fails and leaves the log shown.
+        Assert.ThrowsAny(Of IO.IOException)(Sub() f.carica_dati(IO.Path.Combine(folder, cells(rows(7))(1))))
+        Assert.Equal({1, 98, 1}, {HL.Count, SL.Count, SIGND.Count})
 
         f.Btn_Indietro.PerformClick()
         Assert.Equal(3, f.ListView1.Items.Count)
