@@ -164,10 +164,8 @@ Public Class Form1
         Dim fs As FileStream
         Dim lettore As BinaryReader
         Dim myerror As Boolean
-        Dim i As Integer
         Dim My_Element As New LOG_Element
 
-        i = 0
         myerror = False
 
         ' A String compared with Nothing also equals "", so Nothing or an empty path leaves the
@@ -244,7 +242,6 @@ Public Class Form1
     ''' </summary>
     Sub PrintList_BrowseFolder()
         Dim i As Integer
-        i = 0
         ListView1.Clear()
         ListView1.View = View.Details
         ListView1.Columns.Add("ID", 60, HorizontalAlignment.Left)
@@ -391,7 +388,6 @@ Public Class Form1
 
     End Sub
     Private Sub nuova_riga(ByVal i As Integer)
-        Dim str As String = ""
 
         lista_new_line(i)
         lista_add_str(ConvertBinaryDataToString(SL.Items(i).Data))
@@ -443,7 +439,6 @@ Public Class Form1
     ''' the alarm column.
     ''' </summary>
     Private Sub sign_report()
-        Dim myBin(255) As Byte
         ListView1.Items.Add(" ")
         ListView1.Items(ListView1.Items.Count - 1).SubItems.Add(ValidationToPrint)
         ListView1.Items(ListView1.Items.Count - 1).SubItems.Add("")
@@ -734,11 +729,9 @@ Public Class Form1
     Sub elaboraDati()
         Dim index As Integer
         Dim riga As String = " "
-        Dim i, i_max, pos, index_max As Integer
-        Dim head_Time, head_timeLeft As String
-        Dim ril_prev As DateTime
-        Dim T1, T2, P1, T, T_prev, P_prev As Double
-        Dim skip As Boolean
+        Dim i, pos, index_max As Integer
+        Dim head_Time As String
+        Dim T_prev, P_prev As Double
         Dim tempo As String
 
 
@@ -760,11 +753,9 @@ Public Class Form1
         'ora path ha solo il suo nome senza il path e la sua estensione
         Path = System.Windows.Forms.Application.StartupPath & "\" & strFilename.Substring(pos, index_max) & ".htm"
 
-        skip = True
         '  valori di inizializzazione
 
 
-        ril_prev = New DateTime
         tempo = "&nbsp&nbsp&nbsp&nbsp"
 
         index = 0
@@ -1246,14 +1237,12 @@ Public Class Form1
     End Sub
 
     Private Sub ListView1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListView1.Click
-        Dim elemento As Integer
 
         Try
             ' Column 1 holds the file name only in the folder view. In the single-file view it
             ' holds a date or the signature text, so opening that path fails and the catch shows
             ' strMessage instead, before strFilename or the lists change.
             strNomeFileSel = ListView1.SelectedItems(0).SubItems(1).Text
-            elemento = ListView1.SelectedItems(0).Index
 
             carica_dati(strPath & "\" & strNomeFileSel)
             strFilename = strPath & "\" & strNomeFileSel
@@ -1310,7 +1299,6 @@ Public Class Form1
 
         Dim document As Document
         Dim myFont, myBoldFont As iTextSharp.text.Font
-        Dim index As Integer
         Dim fs As FileStream
         Dim paragraph As Paragraph
         Dim frase As Phrase
@@ -1688,7 +1676,6 @@ Public Class Form1
     ''' </summary>
     Private Sub cmbLingua_SelectionChangeCommitted(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbLingua.SelectionChangeCommitted
 
-        Dim configBuf(10) As Byte
 
         Dim fsconfigwt As New FileStream(My.Application.Info.DirectoryPath & "\" & CONFIG_NAME, FileMode.OpenOrCreate, FileAccess.Write)
         Dim binwritertool As New BinaryWriter(fsconfigwt)

@@ -71,13 +71,11 @@ Public Class StdlinData
     Public CRC As Integer = 0
 
     Public Function BuildData(ByRef d As Byte()) As Integer
-        Dim bytePerDato As Integer = 0
         ' Returns -1 and leaves every field unchanged when the record is not exactly 43 bytes;
         ' otherwise fills the fields and returns 0. The checksum is not verified here.
         If d.Length <> TOTALBYTE Then
             Return -1
         End If
-        Dim enc8 As Text.Encoding = Text.Encoding.ASCII
 
         Me.Data = BytesToNum(d, 0, 4)
         Me.TimeLeft = BytesToNum(d, 4, 4)
