@@ -536,37 +536,28 @@ Public Class Form1
         Dim dtstr As String = ""
         Dim dt As Integer
         Dim mo As Integer
-        Dim ms As Integer
         Dim ye As Integer
         Dim m1 As Integer
         Dim m2 As Integer
         Dim h As String
         Dim mi As String
         Dim sec As String
-        Dim s As Integer
         Dim d As Integer
         Dim d1 As Integer
         Dim d2 As Integer
         Dim d3 As Integer
         Dim shift As Integer
-        Dim mn As Integer = 0
-        Dim hr As Integer = 0
-        Dim dy As Integer = 0
-        Dim year As Integer = 1
-        Dim month As Integer = 1
-        Dim day As Integer = 1
+        Dim seconds As Integer = 0
+        Dim minutes As Integer = 0
+        Dim hours As Integer = 0
         Dim daysmonth(13) As Integer
-        Dim msstr As String = ""
+        Dim daystr As String = ""
         Dim mostr As String = ""
-        Dim dtt As Integer = 0
-        Dim hrr As Integer = 0
-        Dim mii As Integer = 0
-        Dim ss As Integer = 0
+        Dim totDays As Integer = 0
+        Dim totMinutes As Integer = 0
+        Dim totHours As Integer = 0
 
         'definitione dei giorni nel mese
-        For dtt = 0 To 13
-            daysmonth(dtt) = 0
-        Next dtt
         ' daysmonth(k) is the 0-based day of a common year on which month k+1 starts.
         ' daysmonth(12) = 365 closes the table.
         daysmonth(0) = 0
@@ -584,24 +575,20 @@ Public Class Form1
         daysmonth(12) = 365
 
         'Cambio dell'unità di tempo da secondi a minuti
-        mii = Int(binarydata / 60)
-        'il primo valore dell'array ha i seguenti dati
-        'primi tre valori --> minuti / max value --> 59 min
-        'valori successivi --> ore / max value --> 23 ore
-        mn = CType(Int(binarydata - (60 * mii)), Integer)
+        totMinutes = Int(binarydata / 60)
+        seconds = Int(binarydata - (60 * totMinutes))
 
         'Cambio dell'unità di tempo da minuti a ore
-        ss = Int(mii / 60)
-        ' hr takes the minutes left over and dy below takes the hours, while mn above holds the
-        ' seconds. 3725 gives mii 62, mn 5, ss 1, hr 2 and dy 1, printed as 01:02:05.
-        hr = mii - (60 * ss)
+        totHours = Int(totMinutes / 60)
+        ' 3725 gives totMinutes 62, seconds 5, totHours 1 and minutes 2, printed as 01:02:05.
+        minutes = totMinutes - (60 * totHours)
         'cambio dell'unità di tempo da ore a giorni
-        dtt = Int(ss / 24)
-        dy = ss - (24 * dtt)
+        totDays = Int(totHours / 24)
+        hours = totHours - (24 * totDays)
 
 
         'Ora inizio calcolo del calendario
-        d1 = dtt + 365 + 366
+        d1 = totDays + 365 + 366
         ' d1 above counts days from 1 Jan 1968 (366 + 365 days earlier), so each 1461-day block
         ' opens with a leap year. m1 is the number of leap days already passed and m2 the day
         ' within the block. Day 59 of a block is 29 February, so from 60 on that leap day counts
@@ -615,7 +602,7 @@ Public Class Form1
         ' Removing the leap days makes d3 the whole years since 1968 and d the 0-based day of that
         ' year.
         d2 = d1 - m1
-        d3 = CType(Int(d2 / 365), Integer)
+        d3 = Int(d2 / 365)
         d = d1 - d3 * 365 - m1
 
         ' 2100 is the first non leap year after 1900
@@ -644,26 +631,22 @@ Public Class Form1
         ' dt is the 1-based day of the month.
         dt = d - shift + 1
 
-        'calcolo del giorno della settimana dal numero del timestamp
-        s = (dtt + 4) Mod 7
-
-        ' h, mi and sec take dy, hr and mn in that order, each padded to two digits.
-        If dy < 10 Then
-            h = "0" & dy
+        If hours < 10 Then
+            h = "0" & hours
         Else
-            h = dy
+            h = hours
         End If
 
-        If hr < 10 Then
-            mi = "0" & hr
+        If minutes < 10 Then
+            mi = "0" & minutes
         Else
-            mi = hr
+            mi = minutes
         End If
 
-        If mn < 10 Then
-            sec = "0" & mn
+        If seconds < 10 Then
+            sec = "0" & seconds
         Else
-            sec = mn
+            sec = seconds
         End If
 
         mo = mo + 1
@@ -675,12 +658,12 @@ Public Class Form1
         End If
 
         If dt.ToString.Length < 2 Then
-            msstr = "0" & dt.ToString
+            daystr = "0" & dt.ToString
         Else
-            msstr = dt.ToString
+            daystr = dt.ToString
         End If
 
-        dtstr = msstr & "/" & mostr & "/" & (1900 + ye) & " " & h & ":" & mi & ":" & sec
+        dtstr = daystr & "/" & mostr & "/" & (1900 + ye) & " " & h & ":" & mi & ":" & sec
 
         ConvertBinaryDataToString = dtstr
     End Function
