@@ -714,18 +714,18 @@ Public Class Form1
         Dim riga As String = " "
         Dim i, pos, index_max As Integer
         Dim head_Time As String
-        Dim T_prev, P_prev As Double
+        Dim Pmax_prev, Pmin_prev As Double
         Dim tempo As String
 
 
         ' When no file was opened directly, the name clicked in the folder list is used.
         If strFilename = "" Then strFilename = strNomeFileSel
-        ' T_prev holds the highest P1/1000 seen in heating phases and P_prev the lowest seen in
-        ' vacuum phases. A row is picked only when it reaches these starting values. Heating
-        ' resets P_prev to -0.84 and vacuum resets T_prev to 0.3, so each kind of phase starts a
-        ' fresh search.
-        T_prev = 0.3
-        P_prev = -0.86
+        ' Pmax_prev holds the highest P1/1000 seen in heating phases and Pmin_prev the lowest seen
+        ' in vacuum phases. A row is picked only when it reaches these starting values. Heating
+        ' resets Pmin_prev to -0.84 and vacuum resets Pmax_prev to 0.3, so each kind of phase
+        ' starts a fresh search.
+        Pmax_prev = 0.3
+        Pmin_prev = -0.86
 
         'Eliminazione dell'estensione e dei campi di directory dal nome
         pos = strFilename.LastIndexOfAny({"\"c, "/"c}) + 1
@@ -818,17 +818,17 @@ Public Class Form1
                 Exit For
             Else
                 ' Heating rows only track the highest P1. Nothing is written until the first row
-                ' of the next phase. T_prev is not reset between HEATING 1 and HEATING 2, so the
+                ' of the next phase. Pmax_prev is not reset between HEATING 1 and HEATING 2, so the
                 ' peak carries across both.
                 If myFaseCiclo.GetNome(SL.Items(i).UB_CycleStep, SL.Items(i).UB_CycleSubStep) = "HEATING 1" Or myFaseCiclo.GetNome(SL.Items(i).UB_CycleStep, SL.Items(i).UB_CycleSubStep) = "HEATING 2" Then 'Variazione per l'impegna 
 
                     '-----MASSIMO-------
-                    P_prev = -0.84
+                    Pmin_prev = -0.84
 
                     ' The >= makes a later row with an equal value replace the earlier one. The <=
                     ' in the vacuum branches does the same.
-                    If SL.Items(i).P1 / 1000 >= T_prev Then
-                        T_prev = SL.Items(i).P1 / 1000
+                    If SL.Items(i).P1 / 1000 >= Pmax_prev Then
+                        Pmax_prev = SL.Items(i).P1 / 1000
                         index = i
                     End If
                     ' On the first row of a phase this writes the row at index. That is the
@@ -872,9 +872,9 @@ Public Class Form1
 
                 ElseIf myFaseCiclo.GetNome(SL.Items(i).UB_CycleStep, SL.Items(i).UB_CycleSubStep) = "VACUUM 2" Or _
                        myFaseCiclo.GetNome(SL.Items(i).UB_CycleStep, SL.Items(i).UB_CycleSubStep) = "VACUUM 3" Then
-                    T_prev = 0.3
-                    If SL.Items(i).P1 / 1000 <= P_prev Then
-                        P_prev = SL.Items(i).P1 / 1000
+                    Pmax_prev = 0.3
+                    If SL.Items(i).P1 / 1000 <= Pmin_prev Then
+                        Pmin_prev = SL.Items(i).P1 / 1000
                         index = i
                     End If
 
@@ -894,9 +894,9 @@ Public Class Form1
                     End If
 
                 ElseIf myFaseCiclo.GetNome(SL.Items(i).UB_CycleStep, SL.Items(i).UB_CycleSubStep) = "VACUUM 1" Then
-                    T_prev = 0.3
-                    If SL.Items(i).P1 / 1000 <= P_prev Then
-                        P_prev = SL.Items(i).P1 / 1000
+                    Pmax_prev = 0.3
+                    If SL.Items(i).P1 / 1000 <= Pmin_prev Then
+                        Pmin_prev = SL.Items(i).P1 / 1000
                         index = i
                     End If
 
