@@ -90,7 +90,7 @@ Public Class Form1
 
             binwritertool.Close()
             fsconfigwt.Close()
-            cmbLingua.SelectedIndex = 0
+            cmbLingua.SelectedIndex = DEFAULT_LANGUAGE
             LanguageLoad()
         End If
 
@@ -193,7 +193,7 @@ Public Class Form1
                     stHEADER = New String(lettore.ReadChars(6))
                     If stHEADER = "HEADER" Then
                         ' legge i restanti 77 bytes dell'header
-                        myBin = lettore.ReadBytes(77)
+                        myBin = lettore.ReadBytes(HeaderData.TOTALBYTE)
                         If head.BuildData(myBin) < 0 Then
                             ' report error
                             myerror = True
@@ -206,7 +206,7 @@ Public Class Form1
                             ' STDLIN record of the file. With no STDLIN at all, it still holds the
                             ' 77 header bytes.
                             While stSTDLIN = "STDLIN" 'Controllo che non trovi più stdlin per scartare il primo
-                                myBin = lettore.ReadBytes(43)
+                                myBin = lettore.ReadBytes(StdlinData.TOTALBYTE)
                                 stSTDLIN = New String(lettore.ReadChars(6))
 
                             End While
@@ -301,7 +301,7 @@ Public Class Form1
             stHEADER = New String(lettore.ReadChars(6))
             If stHEADER = "HEADER" Then
                 ' legge i restanti 77 bytes dell'header
-                myBin = lettore.ReadBytes(77)
+                myBin = lettore.ReadBytes(HeaderData.TOTALBYTE)
                 If head.BuildData(myBin) < 0 Then
                     BadData = True
                     ' report error
@@ -312,7 +312,7 @@ Public Class Form1
                 End If
             ElseIf stHEADER = "STDLIN" Then
                 ' legge 43 bytes dal file
-                myBin = lettore.ReadBytes(43)
+                myBin = lettore.ReadBytes(StdlinData.TOTALBYTE)
                 If st.BuildData(myBin) < 0 Then
                     ' report error
                     BadData = True
@@ -329,7 +329,7 @@ Public Class Form1
 
             ElseIf stHEADER = "SIGNED" Then
                 ' legge 10 bytes dal file
-                myBin = lettore.ReadBytes(10)
+                myBin = lettore.ReadBytes(SignedData.TOTALBYTE)
                 sign.BuildData(myBin)
                 SIGND.Add(sign)
             Else
@@ -1155,8 +1155,7 @@ Public Class Form1
             Dim colWidth() As Integer = {250, 120, 90, 90, 90, 90, 220, 180}
             TabellaPdf.SetWidths(colWidth)
             TabellaPdf.WidthPercentage = 100
-            ' 1 is Element.ALIGN_CENTER.
-            TabellaPdf.DefaultCell.HorizontalAlignment = 1
+            TabellaPdf.DefaultCell.HorizontalAlignment = Element.ALIGN_CENTER
 
             font = New iTextSharp.text.Font(iTextSharp.text.Font.HELVETICA, 15)
 

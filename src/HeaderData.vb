@@ -4,7 +4,7 @@ Option Explicit On
 ''' The HEADER record that opens a log: a 77-byte body after its 6-character tag.
 ''' </summary>
 Public Class HeaderData
-    Private Const TOTALBYTE As Integer = 77
+    Friend Const TOTALBYTE As Integer = 77
 
     Public Data As Long = 0 'secondi dal 1/1/1970; 0 se la macchina non l'ha impostata
     Public AC_SerialNumber As String = ""

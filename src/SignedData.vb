@@ -4,7 +4,7 @@ Option Explicit On
 ''' The SIGNED record: a 10-byte body after its 6-character tag, the signer's name and a checksum.
 ''' </summary>
 Public Class SignedData
-    Private Const TOTALBYTE As Integer = 10
+    Friend Const TOTALBYTE As Integer = 10
     Private Const STARTMSG As String = "SIGNED"
 
     ' "&&&&&&&&" when nobody signed the cycle.

@@ -1,7 +1,7 @@
 Option Explicit On
 
 Public Class StdlinData
-    Private Const TOTALBYTE As Integer = 43
+    Friend Const TOTALBYTE As Integer = 43
     Private Const STARTMSG As String = "STDLIN"
 
     'Variabili da loggare!!!

@@ -290,10 +290,10 @@ Public Class StdlinDataAnalogLimit
         Max.UB_WaterUsed = 0
 
         Min.Data = Long.MaxValue
-        Min.T1 = 32767
-        Min.T2 = 32767
-        Min.T3 = 32767
-        Min.P1 = 32767
+        Min.T1 = Short.MaxValue
+        Min.T2 = Short.MaxValue
+        Min.T3 = Short.MaxValue
+        Min.P1 = Short.MaxValue
         Min.Vrete = Integer.MaxValue
         Min.CleanWaterLvl = Integer.MaxValue
         Min.WasteWaterLvl = Integer.MaxValue
