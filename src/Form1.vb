@@ -343,7 +343,7 @@ Public Class Form1
 
         ' Needs at least one header. The first letter of its FW_SERIES picks the heading on the
         ' HTML and PDF reports; any other letter gives "LOG-Viewer".
-        Dim sigla As String = HL.Items(0).FW_SERIES.ToString.Substring(0, 1)
+        Dim sigla As String = HL.Items(0).FW_SERIES.Substring(0, 1)
 
         Select Case sigla
             Case "E"
@@ -763,7 +763,7 @@ Public Class Form1
 
         ' int_pdf gets two lines here and a third only when the temperature line is added below.
         ' MakePDF relies on that count.
-        int_pdf.Add(strSeriale & HL.Items(0).AC_SerialNumber.ToString & "    " & strNomeFW & HL.Items(0).FW_SERIES.ToString & "    " & strFWRelease & HL.Items(0).FW_RELEASE.ToString & Environment.NewLine)
+        int_pdf.Add(strSeriale & HL.Items(0).AC_SerialNumber & "    " & strNomeFW & HL.Items(0).FW_SERIES & "    " & strFWRelease & HL.Items(0).FW_RELEASE & Environment.NewLine)
         ' Substring(0, 10) keeps the "dd/MM/yyyy" part of the first record's timestamp.
         int_pdf.Add(strTotCicli & HL.Items(0).AC_TotCicli.ToString & "    " & strTipoCiclo & myFaseCiclo.NomeCiclo(HL, 0) & "    " & strData & ":" & ConvertBinaryDataToString(SL.Items(0).Data).Substring(0, 10) & Environment.NewLine)
 
@@ -1329,7 +1329,7 @@ Public Class Form1
 
             ' Named "<serial>-<total cycles>.pdf". FileMode.Create replaces an earlier report with
             ' the same serial and cycle count.
-            OutputFile = strPath & "\Report\" & HL.Items(0).AC_SerialNumber.ToString & "-" & HL.Items(0).AC_TotCicli.ToString & ".pdf"
+            OutputFile = strPath & "\Report\" & HL.Items(0).AC_SerialNumber & "-" & HL.Items(0).AC_TotCicli.ToString & ".pdf"
 
             myFont = New iTextSharp.text.Font(iTextSharp.text.Font.HELVETICA, 12)
             myBoldFont = New iTextSharp.text.Font(iTextSharp.text.Font.TIMES_ROMAN, 20)

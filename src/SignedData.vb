@@ -23,7 +23,7 @@ Public Class SignedData
 
         Array.Copy(d, nome, 8)
         Me.strSigner = Text.Encoding.ASCII.GetString(d, 0, 8).TrimEnd(Chr(0), " "c)
-        Me.CRC = CInt(StdlinData.BytesToNum(d, 8, 2))
+        Me.CRC = StdlinData.BytesToNum(d, 8, 2)
 
         Return 0
     End Function

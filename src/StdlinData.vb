@@ -79,9 +79,9 @@ Public Class StdlinData
 
         Me.Data = BytesToNum(d, 0, 4)
         Me.TimeLeft = BytesToNum(d, 4, 4)
-        Me.T1 = Convert.ToInt32(BytesToNum(d, 8, 2))
-        Me.T2 = Convert.ToInt32(BytesToNum(d, 10, 2))
-        Me.T3 = Convert.ToInt32(BytesToNum(d, 12, 2))
+        Me.T1 = BytesToNum(d, 8, 2)
+        Me.T2 = BytesToNum(d, 10, 2)
+        Me.T3 = BytesToNum(d, 12, 2)
         ' P1 is the only reading taken as signed; the other two-byte readings stay in the 0 to
         ' 65535 range.
         Me.P1 = GetInt16(BytesToNum(d, 14, 2))
@@ -141,7 +141,7 @@ Public Class StdlinData
         Me.Out_OUT24_EV2 = BitOfByte(d, 40, 1)
         Me.Out_OUT24_EV1 = BitOfByte(d, 40, 0)
         ' Bytes 41 and 42 are the checksum and are left out of the sum in ControlloCRC.
-        Me.CRC = CInt(BytesToNum(d, 41, 2))
+        Me.CRC = BytesToNum(d, 41, 2)
 
         Return 0
     End Function
