@@ -53,9 +53,7 @@ Public Class FaseCiclo
     ''' gives "A005"; 1 means the cycle ended well, -1 a power failure.
     ''' </summary>
     Function GetAllarme(ByVal indice As Long) As String
-        Dim res As String = ""
         Dim result As String = ""
-        Dim strAllarmi As String = ""
 
         ' Checked first, so 1 and -1 only reach the language texts below.
         If indice > 1 Then
@@ -67,44 +65,42 @@ Public Class FaseCiclo
                 Select Case strLanguage
 
                     Case "IT"
-                        strAllarmi = "Fine Ciclo OK"
+                        result = "Fine Ciclo OK"
 
                     Case "EN"
-                        strAllarmi = "Cycle OK"
+                        result = "Cycle OK"
 
                     Case "DE"
-                        strAllarmi = "Zyklus OK"
+                        result = "Zyklus OK"
 
                     Case "FR"
-                        strAllarmi = "Cycle OK"
+                        result = "Cycle OK"
 
                     Case "ES"
-                        strAllarmi = "Ciclo OK"
+                        result = "Ciclo OK"
 
                 End Select
-                result = strAllarmi
             Else
                 ' Code 0 and negatives other than -1 fall through and return an empty string.
                 If indice = -1 Then
                     Select Case strLanguage
 
                         Case "IT"
-                            res = "Interruzione alimentazione"
+                            result = "Interruzione alimentazione"
 
                         Case "EN"
-                            res = "Power failure"
+                            result = "Power failure"
 
                         Case "DE"
-                            res = "Stromausfall"
+                            result = "Stromausfall"
 
                         Case "FR"
-                            res = "Panne de courant"
+                            result = "Panne de courant"
 
                         Case "ES"
-                            res = "Interrupcion de energia"
+                            result = "Interrupcion de energia"
 
                     End Select
-                    result = res
                 End If
             End If
         End If
