@@ -32,10 +32,10 @@ Public Class StdlinDataList
     Public Function GetPressureValue2() As StdlinDataAnalogLimit
 
         Dim limits As New StdlinDataAnalogLimit
-        Dim ns1(Math.Max(9, num)) As Integer
-        Dim ns2(Math.Max(9, num)) As Integer
-        Dim np1(Math.Max(9, num)) As Integer
-        Dim np2(Math.Max(9, num)) As Integer
+        Dim pUscita(Math.Max(9, num)) As Integer
+        Dim stato(Math.Max(9, num)) As Integer
+        Dim pMin(Math.Max(9, num)) As Integer
+        Dim pMax(Math.Max(9, num)) As Integer
         Dim j As Integer
         Dim preStato As Integer
         Dim prePress As Integer
@@ -47,20 +47,20 @@ Public Class StdlinDataList
         ' each phase replaces both.
         limits.Min.P1 = 5000
         limits.Max.P1 = -1000
-        Dim s1 As Integer = 0
+        Dim nFase As Integer = 0
         For j = 0 To num - 1
             ' A phase is identified by the sum UB_CycleStep + UB_CycleSubStep. When it changes,
             ' the phase just left is stored from the previous sample: its last pressure, its key
             ' and its running min and max. The running min and max are then reset. There is a slot
             ' for every sample, and at least ten.
             If j <> 0 And (Items(j).UB_CycleStep + Items(j).UB_CycleSubStep <> preStato) Then
-                ns1(s1) = prePress
-                ns2(s1) = preStato
-                np1(s1) = preminPress
-                np2(s1) = premaxPress
+                pUscita(nFase) = prePress
+                stato(nFase) = preStato
+                pMin(nFase) = preminPress
+                pMax(nFase) = premaxPress
                 limits.Min.P1 = 5000
                 limits.Max.P1 = -1000
-                s1 += 1
+                nFase += 1
             End If
 
             GetMinMax(Items(j).P1, limits.Min.P1, limits.Max.P1)
@@ -68,10 +68,10 @@ Public Class StdlinDataList
             ' Example with keys 10,10,20,20,20: slot 0 holds key 10 with the second sample's
             ' pressure, and slot 1 holds key 20 with the fifth sample's pressure.
             If (j = num - 1) Then
-                ns1(s1) = Items(j).P1
-                ns2(s1) = Items(j).UB_CycleStep + Items(j).UB_CycleSubStep
-                np1(s1) = limits.Min.P1
-                np2(s1) = limits.Max.P1
+                pUscita(nFase) = Items(j).P1
+                stato(nFase) = Items(j).UB_CycleStep + Items(j).UB_CycleSubStep
+                pMin(nFase) = limits.Min.P1
+                pMax(nFase) = limits.Max.P1
             End If
 
             preStato = Items(j).UB_CycleStep + Items(j).UB_CycleSubStep
@@ -83,11 +83,11 @@ Public Class StdlinDataList
 
         ' Slots 1, 3 and 5 show the phase minimum, and slots 2 and 4 show the maximum. Unfilled
         ' slots read 0 and name "SCONOSCIUTA". Pressure is in thousandths, so 1013 shows as 1.013.
-        MsgBox("PRESSIONE " & ConvertiInNome(ns2(1)) & ": " & (np1(1) / 1000).ToString("##0.000") & vbLf & vbLf & _
-               "PRESSIONE " & ConvertiInNome(ns2(2)) & ": " & (np2(2) / 1000).ToString("##0.000") & vbLf & vbLf & _
-               "PRESSIONE " & ConvertiInNome(ns2(3)) & ": " & (np1(3) / 1000).ToString("##0.000") & vbLf & vbLf & _
-               "PRESSIONE " & ConvertiInNome(ns2(4)) & ": " & (np2(4) / 1000).ToString("##0.000") & vbLf & vbLf & _
-               "PRESSIONE " & ConvertiInNome(ns2(5)) & ": " & (np1(5) / 1000).ToString("##0.000") & vbLf & vbLf, _
+        MsgBox("PRESSIONE " & ConvertiInNome(stato(1)) & ": " & (pMin(1) / 1000).ToString("##0.000") & vbLf & vbLf & _
+               "PRESSIONE " & ConvertiInNome(stato(2)) & ": " & (pMax(2) / 1000).ToString("##0.000") & vbLf & vbLf & _
+               "PRESSIONE " & ConvertiInNome(stato(3)) & ": " & (pMin(3) / 1000).ToString("##0.000") & vbLf & vbLf & _
+               "PRESSIONE " & ConvertiInNome(stato(4)) & ": " & (pMax(4) / 1000).ToString("##0.000") & vbLf & vbLf & _
+               "PRESSIONE " & ConvertiInNome(stato(5)) & ": " & (pMin(5) / 1000).ToString("##0.000") & vbLf & vbLf, _
                MsgBoxStyle.Information, "Valori pressione")
         ' By now limits holds only the last phase's min and max.
         GetPressureValue2 = limits
@@ -95,10 +95,10 @@ Public Class StdlinDataList
     End Function
     Public Sub GetPressureValue()
         Dim limits As New StdlinDataAnalogLimit
-        Dim np1(Math.Max(9, num)) As Integer
-        Dim np2(Math.Max(9, num)) As Integer
-        Dim np3(Math.Max(9, num)) As Integer
-        Dim np4(Math.Max(9, num)) As Integer
+        Dim pUscita(Math.Max(9, num)) As Integer
+        Dim stato(Math.Max(9, num)) As Integer
+        Dim pMin(Math.Max(9, num)) As Integer
+        Dim pMax(Math.Max(9, num)) As Integer
         Dim j As Integer
         Dim preStato As Integer
         Dim prePress As Integer
@@ -108,24 +108,24 @@ Public Class StdlinDataList
 
         limits.Min.P1 = 5000
         limits.Max.P1 = -1000
-        Dim s1 As Integer = 0
+        Dim nFase As Integer = 0
         For j = 0 To num - 1
             If j <> 0 And (Items(j).UB_CycleStep + Items(j).UB_CycleSubStep <> preStato) Then
-                np1(s1) = prePress
-                np2(s1) = preStato
-                np3(s1) = preminPress
-                np4(s1) = premaxPress
+                pUscita(nFase) = prePress
+                stato(nFase) = preStato
+                pMin(nFase) = preminPress
+                pMax(nFase) = premaxPress
                 limits.Min.P1 = 5000
                 limits.Max.P1 = -1000
-                s1 += 1
+                nFase += 1
             End If
 
             GetMinMax(Items(j).P1, limits.Min.P1, limits.Max.P1)
             If (j = num - 1) Then
-                np1(s1) = Items(j).P1
-                np2(s1) = Items(j).UB_CycleStep + Items(j).UB_CycleSubStep
-                np3(s1) = limits.Min.P1
-                np4(s1) = limits.Max.P1
+                pUscita(nFase) = Items(j).P1
+                stato(nFase) = Items(j).UB_CycleStep + Items(j).UB_CycleSubStep
+                pMin(nFase) = limits.Min.P1
+                pMax(nFase) = limits.Max.P1
             End If
 
             preStato = Items(j).UB_CycleStep + Items(j).UB_CycleSubStep
@@ -136,15 +136,15 @@ Public Class StdlinDataList
 
 
         ' Only slots 0 to 8 are shown, so a tenth phase is stored but not displayed.
-        MsgBox(ConvertiInNome(np2(0)) & vbLf & "Puscita: " & (np1(0) / 1000).ToString("##0.000") & "; Pmin: " & (np3(0) / 1000).ToString("##0.000") & "; Pmax: " & (np4(0) / 1000).ToString("##0.000") & vbLf & vbLf & _
-               ConvertiInNome(np2(1)) & vbLf & "Puscita: " & (np1(1) / 1000).ToString("##0.000") & "; Pmin: " & (np3(1) / 1000).ToString("##0.000") & "; Pmax: " & (np4(1) / 1000).ToString("##0.000") & vbLf & vbLf & _
-               ConvertiInNome(np2(2)) & vbLf & "Puscita: " & (np1(2) / 1000).ToString("##0.000") & "; Pmin: " & (np3(2) / 1000).ToString("##0.000") & "; Pmax: " & (np4(2) / 1000).ToString("##0.000") & vbLf & vbLf & _
-               ConvertiInNome(np2(3)) & vbLf & "Puscita: " & (np1(3) / 1000).ToString("##0.000") & "; Pmin: " & (np3(3) / 1000).ToString("##0.000") & "; Pmax: " & (np4(3) / 1000).ToString("##0.000") & vbLf & vbLf & _
-               ConvertiInNome(np2(4)) & vbLf & "Puscita: " & (np1(4) / 1000).ToString("##0.000") & "; Pmin: " & (np3(4) / 1000).ToString("##0.000") & "; Pmax: " & (np4(4) / 1000).ToString("##0.000") & vbLf & vbLf & _
-               ConvertiInNome(np2(5)) & vbLf & "Puscita: " & (np1(5) / 1000).ToString("##0.000") & "; Pmin: " & (np3(5) / 1000).ToString("##0.000") & "; Pmax: " & (np4(5) / 1000).ToString("##0.000") & vbLf & vbLf & _
-               ConvertiInNome(np2(6)) & vbLf & "Puscita: " & (np1(6) / 1000).ToString("##0.000") & "; Pmin: " & (np3(6) / 1000).ToString("##0.000") & "; Pmax: " & (np4(6) / 1000).ToString("##0.000") & vbLf & vbLf & _
-               ConvertiInNome(np2(7)) & vbLf & "Puscita: " & (np1(7) / 1000).ToString("##0.000") & "; Pmin: " & (np3(7) / 1000).ToString("##0.000") & "; Pmax: " & (np4(7) / 1000).ToString("##0.000") & vbLf & vbLf & _
-               ConvertiInNome(np2(8)) & vbLf & "Puscita: " & (np1(8) / 1000).ToString("##0.000") & "; Pmin: " & (np3(8) / 1000).ToString("##0.000") & "; Pmax: " & (np4(8) / 1000).ToString("##0.000") & vbLf & vbLf, _
+        MsgBox(ConvertiInNome(stato(0)) & vbLf & "Puscita: " & (pUscita(0) / 1000).ToString("##0.000") & "; Pmin: " & (pMin(0) / 1000).ToString("##0.000") & "; Pmax: " & (pMax(0) / 1000).ToString("##0.000") & vbLf & vbLf & _
+               ConvertiInNome(stato(1)) & vbLf & "Puscita: " & (pUscita(1) / 1000).ToString("##0.000") & "; Pmin: " & (pMin(1) / 1000).ToString("##0.000") & "; Pmax: " & (pMax(1) / 1000).ToString("##0.000") & vbLf & vbLf & _
+               ConvertiInNome(stato(2)) & vbLf & "Puscita: " & (pUscita(2) / 1000).ToString("##0.000") & "; Pmin: " & (pMin(2) / 1000).ToString("##0.000") & "; Pmax: " & (pMax(2) / 1000).ToString("##0.000") & vbLf & vbLf & _
+               ConvertiInNome(stato(3)) & vbLf & "Puscita: " & (pUscita(3) / 1000).ToString("##0.000") & "; Pmin: " & (pMin(3) / 1000).ToString("##0.000") & "; Pmax: " & (pMax(3) / 1000).ToString("##0.000") & vbLf & vbLf & _
+               ConvertiInNome(stato(4)) & vbLf & "Puscita: " & (pUscita(4) / 1000).ToString("##0.000") & "; Pmin: " & (pMin(4) / 1000).ToString("##0.000") & "; Pmax: " & (pMax(4) / 1000).ToString("##0.000") & vbLf & vbLf & _
+               ConvertiInNome(stato(5)) & vbLf & "Puscita: " & (pUscita(5) / 1000).ToString("##0.000") & "; Pmin: " & (pMin(5) / 1000).ToString("##0.000") & "; Pmax: " & (pMax(5) / 1000).ToString("##0.000") & vbLf & vbLf & _
+               ConvertiInNome(stato(6)) & vbLf & "Puscita: " & (pUscita(6) / 1000).ToString("##0.000") & "; Pmin: " & (pMin(6) / 1000).ToString("##0.000") & "; Pmax: " & (pMax(6) / 1000).ToString("##0.000") & vbLf & vbLf & _
+               ConvertiInNome(stato(7)) & vbLf & "Puscita: " & (pUscita(7) / 1000).ToString("##0.000") & "; Pmin: " & (pMin(7) / 1000).ToString("##0.000") & "; Pmax: " & (pMax(7) / 1000).ToString("##0.000") & vbLf & vbLf & _
+               ConvertiInNome(stato(8)) & vbLf & "Puscita: " & (pUscita(8) / 1000).ToString("##0.000") & "; Pmin: " & (pMin(8) / 1000).ToString("##0.000") & "; Pmax: " & (pMax(8) / 1000).ToString("##0.000") & vbLf & vbLf, _
                MsgBoxStyle.Information, "Valori pressione")
 
     End Sub
@@ -194,7 +194,7 @@ Public Class StdlinDataList
     Public Sub GetLimit()
         Dim limits As New StdlinDataAnalogLimit
         Dim i As Integer
-        Dim s2 As String = ""
+        Dim strStato As String = ""
         For i = 0 To num - 1
             ' Only samples in step 40 ("STERILIZZAZIONE" in ConvertiInNome) count. If there are
             ' none, the start values are shown: 327.67 for each Min and 0 for each Max.
@@ -223,12 +223,12 @@ Public Class StdlinDataList
         ' shows as "A" plus the code less 1000, so 1012 shows as "A12". A value of 1 means the
         ' cycle ended OK, and 0 leaves the status empty.
         If Items(num - 1).Allarme > 1 Then
-            s2 = "A" & Convert.ToString(Items(num - 1).Allarme - 1000)
+            strStato = "A" & Convert.ToString(Items(num - 1).Allarme - 1000)
         ElseIf (Items(num - 1).Allarme = 1) Then
-            s2 = strFineciclo
+            strStato = strFineciclo
         End If
         ' Temperatures are in hundredths, so 12150 shows as 121.50.
-        MsgBox((limits.Min.T1 / 100).ToString("##0.00") & " < T1 < " & (limits.Max.T1 / 100).ToString("##0.00") & vbLf & (limits.Min.T2 / 100).ToString("##0.00") & " < T2 < " & (limits.Max.T2 / 100).ToString("##0.00") & vbLf & (limits.Min.P1 / 1000).ToString("##0.000") & " < P < " & (limits.Max.P1 / 1000).ToString("##0.000") & vbLf & "Stato: " & s2, MsgBoxStyle.Information, "Valori limite")
+        MsgBox((limits.Min.T1 / 100).ToString("##0.00") & " < T1 < " & (limits.Max.T1 / 100).ToString("##0.00") & vbLf & (limits.Min.T2 / 100).ToString("##0.00") & " < T2 < " & (limits.Max.T2 / 100).ToString("##0.00") & vbLf & (limits.Min.P1 / 1000).ToString("##0.000") & " < P < " & (limits.Max.P1 / 1000).ToString("##0.000") & vbLf & "Stato: " & strStato, MsgBoxStyle.Information, "Valori limite")
     End Sub
     ''' <summary>
     ''' Index 0 holds the lower of the T1 and T2 minimums, and index 1 the higher of their maximums,
