@@ -275,7 +275,7 @@ Public Class Form1
         Dim sign As New SignedData
         Dim myBin(255) As Byte
 
-        Dim stHEADER As String
+        Dim stTAG As String
         Dim fs As FileStream
         Dim lettore As BinaryReader
 
@@ -297,9 +297,9 @@ Public Class Form1
         ' The loop ends only on a failed record or an unknown tag. At end of file ReadChars
         ' returns no characters, and the empty tag ends the loop.
         Do Until BadData
-            ' legge "HEADER"
-            stHEADER = New String(lettore.ReadChars(6))
-            If stHEADER = "HEADER" Then
+            ' legge il tag del record
+            stTAG = New String(lettore.ReadChars(6))
+            If stTAG = "HEADER" Then
                 ' legge i restanti 77 bytes dell'header
                 myBin = lettore.ReadBytes(HeaderData.TOTALBYTE)
                 If head.BuildData(myBin) < 0 Then
@@ -310,7 +310,7 @@ Public Class Form1
                     ' agginge l'header al vettore
                     HL.Add(head)
                 End If
-            ElseIf stHEADER = "STDLIN" Then
+            ElseIf stTAG = "STDLIN" Then
                 ' legge 43 bytes dal file
                 myBin = lettore.ReadBytes(StdlinData.TOTALBYTE)
                 If st.BuildData(myBin) < 0 Then
@@ -327,7 +327,7 @@ Public Class Form1
                 End If
 
 
-            ElseIf stHEADER = "SIGNED" Then
+            ElseIf stTAG = "SIGNED" Then
                 ' legge 10 bytes dal file
                 myBin = lettore.ReadBytes(SignedData.TOTALBYTE)
                 sign.BuildData(myBin)
@@ -1263,7 +1263,7 @@ Public Class Form1
         lblCiclo.Visible = False
     End Sub
 
-    Private Sub menu_CreaPdf_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menu_CreaPDF1.Click
+    Private Sub menu_CreaPDF1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menu_CreaPDF1.Click
         MakePDF(False)
     End Sub
 
@@ -1647,7 +1647,7 @@ Public Class Form1
         End Try
 
     End Sub
-    Private Sub MenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menu_CreaPDF2.Click
+    Private Sub menu_CreaPDF2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menu_CreaPDF2.Click
         MakePDF(True)
     End Sub
 
